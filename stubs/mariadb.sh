@@ -6,7 +6,8 @@ set -e
 dir=${LANVEVIK_DB:-/tmp/lanvevik-db}
 root=$(cd "$(dirname "$0")/.." && pwd)
 run() { mariadb --no-defaults --socket="$dir/socket" "$@"; }
-mariadb-admin --no-defaults --socket="$dir/socket" ping >/dev/null 2>&1 && exit 0
+up() { mariadb-admin --no-defaults --socket="$dir/socket" ping >/dev/null 2>&1; }
+up && exit 0
 mkdir -p "$dir"
 if [ ! -d "$dir/data" ]; then
     mariadb-install-db --no-defaults --datadir="$dir/data" --user="$(id -un)" >"$dir/install.log"
@@ -16,7 +17,7 @@ mariadbd --no-defaults --datadir="$dir/data" --socket="$dir/socket" --pid-file="
     --bind-address=127.0.0.1 --port=3307 --skip-name-resolve --lower-case-table-names=1 \
     --user="$(id -un)" >"$dir/server.log" 2>&1 &
 for i in $(seq 60); do
-    mariadb-admin --no-defaults --socket="$dir/socket" ping >/dev/null 2>&1 && break
+    up && break
     sleep 1
 done
 if [ -n "$new" ]; then
