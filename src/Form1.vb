@@ -32,50 +32,55 @@ Public Class Form1
         cn.Open(Zetesis_Con, "", "")
 
         ' The LOG lock row is marked as taken before any abstract changes, and is set back to N
-        ' only after every row is rewritten.
+        ' after every row is rewritten, or when the work fails.
         cn.Execute("UPDATE SYS_LOCK SET LK_LOCKED = 'S' WHERE LK_NAME = 'LOG'")
-        ' Abstracts starting with a zero byte become null here, so the select below skips them and
-        ' they are never rewritten.
-        cn.Execute("update book_main set BK_ABSTR=null where cast(BK_ABSTR as binary(1))=0x00")
-        rs = cn.Execute("SELECT bk_inv,bk_ABSTR FROM BOOK_MAIN WHERE BK_ABSTR IS NOT NULL")
+        Try
+            ' Abstracts starting with a zero byte become null here, so the select below skips them and
+            ' they are never rewritten.
+            cn.Execute("update book_main set BK_ABSTR=null where cast(BK_ABSTR as binary(1))=0x00")
+            rs = cn.Execute("SELECT bk_inv,bk_ABSTR FROM BOOK_MAIN WHERE BK_ABSTR IS NOT NULL")
 
-        Dim ch As Byte
+            Dim ch As Byte
 
-        Do Until rs.EOF
+            Do Until rs.EOF
 
-            inv = rs.Fields("bk_inv").Value
-            s = ""
-
-
-            ''''''''''''''''HEX 
-
-            For Each ch In rs.Fields("bk_ABSTR").Value
-                ' Drops carriage return (13) and line feed (10) bytes and keeps every other byte
-                ' in order.
-                If ch <> "13" And ch <> "10" Then s = s & Chr(ch)
-            Next
-
-            Dim cmd As Command = New Command
-            cmd.ActiveConnection = cn
-            ' The abstract goes in as a binary literal; if no bytes are left it is just 0x.
-            cmd.CommandText = "update book_main set bk_abstr= (" & toHexString(s) & ") where bk_inv=?"
-            cmd.Parameters.Append(cmd.CreateParameter("inv", DataTypeEnum.adVarWChar, ParameterDirectionEnum.adParamInput, Math.Max(Len(inv), 1), inv))
-            cmd.Execute()
+                inv = rs.Fields("bk_inv").Value
+                s = ""
 
 
-            rs.MoveNext()
+                ''''''''''''''''HEX 
 
-        Loop
-        rs.Close()
+                For Each ch In rs.Fields("bk_ABSTR").Value
+                    ' Drops carriage return (13) and line feed (10) bytes and keeps every other byte
+                    ' in order.
+                    If ch <> "13" And ch <> "10" Then s = s & Chr(ch)
+                Next
 
-        cn.Execute("UPDATE SYS_LOCK SET LK_LOCKED = 'N' WHERE LK_NAME = 'LOG'")
+                Dim cmd As Command = New Command
+                cmd.ActiveConnection = cn
+                ' The abstract goes in as a binary literal; if no bytes are left it is just 0x.
+                cmd.CommandText = "update book_main set bk_abstr= (" & toHexString(s) & ") where bk_inv=?"
+                cmd.Parameters.Append(cmd.CreateParameter("inv", DataTypeEnum.adVarWChar, ParameterDirectionEnum.adParamInput, Math.Max(Len(inv), 1), inv))
+                cmd.Execute()
 
-        cn.Close()
+
+                rs.MoveNext()
+
+            Loop
+            rs.Close()
+        Catch ex As Exception
+            MsgBox(ex.Message)
+            Exit Sub
+        Finally
+            cn.Execute("UPDATE SYS_LOCK SET LK_LOCKED = 'N' WHERE LK_NAME = 'LOG'")
+
+            cn.Close()
+
+            Button1.Enabled = True
+        End Try
 
         MsgBox("Operazione Completata.")
         ToolStripStatusLabel1.Text = "Elaborazione conclusa"
-
-        Button1.Enabled = True
 
     End Sub
 
